@@ -2,15 +2,11 @@ Public Class ServiceTests
     ' One stand-in for all the tests, on a free port of this machine.
     Private Shared ReadOnly StandInUrl As String = "http://localhost:" & StartStandIn() & "/cosuserwebdesktop.asmx"
 
-    Private Shared Function FreePort() As Integer
+    Private Shared Function StartStandIn() As Integer
         Dim probe As New TcpListener(IPAddress.Loopback, 0)
         probe.Start()
-        FreePort = CType(probe.LocalEndpoint, IPEndPoint).Port
+        Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
         probe.Stop()
-    End Function
-
-    Private Shared Function StartStandIn() As Integer
-        Dim port As Integer = FreePort()
         StandIn.Start("http://localhost:" & port & "/")
         Return port
     End Function
