@@ -6,13 +6,12 @@ Public Module StandIn
     Private Const ServiceNs As String = "http://tempuri.org/"
 
     ' Starts answering at the prefix, such as http://localhost:8731/, and returns at once.
-    Public Function Start(prefix As String) As HttpListener
+    Public Sub Start(prefix As String)
         Dim listener As New HttpListener()
         listener.Prefixes.Add(prefix)
         listener.Start()
         listener.BeginGetContext(AddressOf Answer, listener)
-        Return listener
-    End Function
+    End Sub
 
     Private Sub Answer(pending As IAsyncResult)
         Dim listener As HttpListener = CType(pending.AsyncState, HttpListener)
